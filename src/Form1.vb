@@ -61,6 +61,7 @@ Public Class Form1
         MyApp_Par_Dodatkowe.AddNew("Czy plik premii zawiera symbol listy płac <Tak/Nie>", "Nie", "", {"Tak", "Nie"})
         MyApp_Par_Dodatkowe.AddNew("Format pliku premii <CSV/XLS>", "CSV", "", {"CSV", "XLS"})
         MyApp_Par_Dodatkowe.AddNew("Importuj premie jako aktualizację <Tak/Nie>", "Tak", "", {"Tak", "Nie"})
+        MyApp_Par_Dodatkowe.AddNew("Adres API HRAppki", _www, "")
         _Bledy_Do_Statusu = True
         _Bledy_Do_Logu = True
 
@@ -606,7 +607,7 @@ Public Class Form1
         Form_Status_Dodaj_Opis("Start importu danych...")
         LOG_Zapisz_do_LOGu("Start importu danych...")
         Try
-            _www = JK_LastChar(_www, "/")
+            _www = JK_LastChar(Rejestr_Odczytaj("Adres API HRAppki"), "/")
 
             If Auth("import@firma.example", "<PASSWORD>", 1) = True Then
                 _Last_Json = _Last_Json

@@ -254,6 +254,8 @@ Module Module_Optima_HRappka
 
     End Function
     Public Sub Wylogowanie_Z_Optimy(ByVal _form As Object)
-
+        If JK_OPT_Login IsNot Nothing Then JK_OPT_Login.Logout()
+        JK_OPT_Login = Nothing
+        JK_OPT_Sesja = Nothing
     End Sub
 End Module
