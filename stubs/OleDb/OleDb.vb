@@ -61,9 +61,7 @@ Namespace Global.System.Data.OleDb
                                 Next
                                 naglowek = False
                             Else
-                                Dim wartosci(czytnik.FieldCount - 1) As Object
-                                czytnik.GetValues(wartosci)
-                                _Tabela.Rows.Add(wartosci)
+                                _Tabela.Rows.Add(Enumerable.Range(0, czytnik.FieldCount).Select(AddressOf czytnik.GetValue).ToArray())
                             End If
                         End While
                         Return _Tabela.Rows.Count
