@@ -39,10 +39,11 @@ Module Module_Optima_HRappka
             Dim Pracownicy_data_role As Object
             Dim Pracownicy_data_passport As Object
 
-            ' The cast requires _JSON to be an object array, or it throws into the outer Catch.
+            ' The cast requires _JSON to be a JSON array (an object array, or an ArrayList from Mono's
+            ' serializer), or it throws into the outer Catch.
             ' Only element 0 is imported. An empty array skips all field filling and still returns
             ' "".
-            If CType(_JSON, Object()).Length > 0 Then
+            If CType(_JSON, ICollection).Count > 0 Then
 
                 '------ dane pracownika
                 Pracownicy_data = _JSON(0)("employee")
