@@ -3,7 +3,7 @@
 # serwer HRAppki na 127.0.0.1:$HRAPPKA_PORT i parametry programu w rejestrze Mono wskazujące na nie.
 set -euo pipefail
 cd "$(dirname "$0")"
-export BAZA=${BAZA:-optima_dorrelor} HRAPPKA_PORT=${HRAPPKA_PORT:-18080} MONO_IOMAP=all
+export BAZA=${BAZA:-optima_dorrelor} HRAPPKA_PORT=${HRAPPKA_PORT:-18080}
 dotnet build -v q -nologo JKImportDorreLor.sln >/dev/null
 pg_ctlcluster 15 main status >/dev/null 2>&1 || pg_ctlcluster 15 main start
 PGPASSWORD=optima psql -h localhost -U optima -d "$BAZA" -c "SELECT 1" >/dev/null 2>&1 || bash stubs/baza.sh
