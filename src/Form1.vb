@@ -322,6 +322,7 @@ Public Class Form1
                 Dim oColumn4 As DataColumn
                 oColumn4 = New DataColumn("status")
                 dt.Columns.Add(oColumn4)
+                DataGridView1.DataSource = Nothing
                 DataGridView1.DataSource = dt
             End If
 

@@ -96,8 +96,9 @@ Public Module Wspolne
         End Try
     End Function
 
+    ''' <summary>Kolumna status, jak ją pokazuje tabela okna po imporcie.</summary>
     Public Function Statusy(okno As Form1) As String()
-        Return okno.dt.Rows.Cast(Of DataRow).Select(Function(w) w("status").ToString()).ToArray()
+        Return okno.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(w) w.Cells("status").Value.ToString()).ToArray()
     End Function
 
     ''' <summary>Serwer HRAppki (stubs/HRAppka) na wolnym porcie z podanym plikiem danych; parametr adresu wskazuje na niego.</summary>
