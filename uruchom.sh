@@ -5,7 +5,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 export BAZA=${BAZA:-optima_dorrelor} HRAPPKA_PORT=${HRAPPKA_PORT:-18080}
 dotnet build -v q -nologo JKImportDorreLor.sln >/dev/null
-pg_ctlcluster 15 main status >/dev/null 2>&1 || pg_ctlcluster 15 main start
+pg_isready -q || pg_ctlcluster 15 main restart
 PGPASSWORD=optima psql -h localhost -U optima -d "$BAZA" -c "SELECT 1" >/dev/null 2>&1 || bash stubs/baza.sh
 ustaw_parametr() {  # nazwa wartość: wpis w rejestrze Mono (HKCU\Software\JK\JKImportDorreLorHRAPPKA)
   local plik=~/.mono/registry/CurrentUser/software/jk/jkimportdorrelorhrappka/values.xml

@@ -6,7 +6,7 @@ cd "$(dirname "$0")/.."
 BAZA=${BAZA:-optima_dorrelor}
 BAZA_UZYTKOWNIK=${BAZA_UZYTKOWNIK:-optima}
 BAZA_HASLO=${BAZA_HASLO:-optima}
-pg_ctlcluster 15 main status >/dev/null 2>&1 || pg_ctlcluster 15 main start
+pg_isready -q || pg_ctlcluster 15 main restart
 export PGOPTIONS="-c client_min_messages=warning"
 psql_admin() { runuser -u postgres -- psql -v ON_ERROR_STOP=1 -q "$@"; }
 psql_admin -c "DROP DATABASE IF EXISTS $BAZA WITH (FORCE)"
