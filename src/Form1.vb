@@ -447,9 +447,11 @@ Public Class Form1
                                             waznydo = Format(Dateee, "yyyy-MM-dd")
                                             Dim dt4 As DataTable = Tabela_Select("*", "CDN.Dodatki INNER JOIN CDN.DodatkiHist ON CDN.Dodatki.DOD_DodId = CDN.DodatkiHist.DOH_DodId", "(CDN.Dodatki.DOD_PraId =" & dt2.Rows(0)("PRE_PraId") & ") AND (CDN.Dodatki.DOD_Nazwa = '" & dt3.Rows(0)("TWP_Nazwa") & "') AND (CDN.DodatkiHist.DOH_WaznyOd = CONVERT(DATETIME, '" & Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01 00:00:00', 102)) AND (CDN.DodatkiHist.DOH_WaznyDo = CONVERT(DATETIME, '" & waznydo & " 00:00:00', 102))")
                                             If dt4.Rows.Count = 0 Then 'nie znaleziono premii
-                                                Dim dodid_nowy1 As Integer = Tabela_Insert("CDN.Dodatki", dod_kol, dod_zap, "DOD_DodId", "DOD_DodId")
+                                                Dim wartosc As String = dr(column.ColumnName).ToString
+                                                Dim wartoscSql As String = ""
+                                                Dim poprawnaWartosc As Boolean = Liczba_SQL(wartosc, wartoscSql)
+                                                Dim dodid_nowy1 As Integer = If(poprawnaWartosc, Tabela_Insert("CDN.Dodatki", dod_kol, dod_zap, "DOD_DodId", "DOD_DodId"), 0)
                                                 If dodid_nowy1 <> 0 Then
-                                                    Dim wartosc As String = dr(column.ColumnName)
                                                     col1 = Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01"
                                                     Dateee = CDate(col1).AddMonths(1).AddDays(-1)
                                                     waznydo = Format(Dateee, "yyyy-MM-dd")
@@ -460,8 +462,6 @@ Public Class Form1
                                                             istp = dt6.Rows(0)("DDf_DDfID")
                                                         End If
                                                     End If
-                                                    Dim wartoscSql As String = ""
-                                                    Dim poprawnaWartosc As Boolean = Liczba_SQL(wartosc, wartoscSql)
                                                     dodh_zap = dodid_nowy1 & "," & dt3.Rows(0)("TWP_TwpId") & "," & istp & ",'" & dt3.Rows(0)("TWP_Nazwa") & "','1900-01-01 00:00:00','2999-12-31 00:00:00','" & Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01 00:00:00','" & waznydo & " 00:00:00'," & wartoscSql & ",0,'','',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "','ADMIN','Administrator','ADMIN','Administrator'"
                                                     If poprawnaWartosc AndAlso Tabela_Insert("CDN.DodatkiHist", dodh_kol, dodh_zap, " DOH_DohId", " DOH_DohId") <> 0 Then
                                                         dr("status") = pom_status
@@ -483,7 +483,9 @@ Public Class Form1
                                             Dim dt4 As DataTable = Tabela_Select(" top(1) *", "CDN.Dodatki INNER JOIN CDN.DodatkiHist ON CDN.Dodatki.DOD_DodId = CDN.DodatkiHist.DOH_DodId", "(CDN.Dodatki.DOD_PraId =" & dt2.Rows(0)("PRE_PraId") & ") AND (CDN.Dodatki.DOD_Nazwa = '" & dt3.Rows(0)("TWP_Nazwa") & "') ", "DOH_DohId DESC")
 
                                             Dim istp As Object = "NULL"
-                                            Dim wartosc As String = dr(column.ColumnName)
+                                            Dim wartosc As String = dr(column.ColumnName).ToString
+                                            Dim wartoscSql As String = ""
+                                            Dim poprawnaWartosc As Boolean = Liczba_SQL(wartosc, wartoscSql)
                                             Dim waznyod As String
                                             Dim col1 As String
                                             col1 = Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01"
@@ -502,26 +504,22 @@ Public Class Form1
                                                 DOH_DohId = dt4.Rows(0)("DOH_DohId")
                                                 Dim dodzap As String
                                                 dodzap = "update CDN.DodatkiHist set DOH_OkresDo = '" & Format(CDate(waznyod).AddDays(-1), "yyyy-MM-dd") & "' where DOH_DohId = " & DOH_DohId
-                                                Tabela_WykonajPolecenie(dodzap)
+                                                If poprawnaWartosc Then Tabela_WykonajPolecenie(dodzap)
                                                 Module_JK_Funkcje.oo()
                                             Else 'NIE znaleziono - dodaj dodatek 
-                                                dodid_nowy = Tabela_Insert("CDN.Dodatki", dod_kol, dod_zap, "DOD_DodId", "DOD_DodId")
+                                                dodid_nowy = If(poprawnaWartosc, Tabela_Insert("CDN.Dodatki", dod_kol, dod_zap, "DOD_DodId", "DOD_DodId"), 0)
 
-                                                If dodid_nowy <> 0 Then
-                                                    If pliklibr = True Then
-                                                        Dim dt6 As DataTable = Tabela_Select("DDf_DDfID", "CDN.DokDefinicje", "(DDf_Klasa = 600) AND (DDf_Symbol = '" & dr("lista").ToString.Replace("'", "''") & "')")
-                                                        If dt6.Rows.Count > 0 Then
-                                                            istp = dt6.Rows(0)("DDf_DDfID")
-                                                        End If
-                                                    End If
-                                                Else
-
+                                                If dodid_nowy = 0 Then
                                                     pom_status = "niepowodzenie"
                                                     dr("status") = pom_status
                                                 End If
                                             End If
-                                            Dim wartoscSql As String = ""
-                                            Dim poprawnaWartosc As Boolean = Liczba_SQL(wartosc, wartoscSql)
+                                            If pliklibr = True Then
+                                                Dim dt6 As DataTable = Tabela_Select("DDf_DDfID", "CDN.DokDefinicje", "(DDf_Klasa = 600) AND (DDf_Symbol = '" & dr("lista").ToString.Replace("'", "''") & "')")
+                                                If dt6.Rows.Count > 0 Then
+                                                    istp = dt6.Rows(0)("DDf_DDfID")
+                                                End If
+                                            End If
                                             dodh_zap = dodid_nowy & "," & dt3.Rows(0)("TWP_TwpId") & "," & istp & ",'" & dt3.Rows(0)("TWP_Nazwa") & "','" & waznyod & " 00:00:00','" & "2999-12-31 00:00:00','" & col1 & " 00:00:00','" & Format(Dateee, "yyyy-MM-dd") & " 00:00:00'," & wartoscSql & ",0,'','',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "','ADMIN','Administrator','ADMIN','Administrator'"
 
 

@@ -61,18 +61,20 @@ Public Class TestyImportu
         Na_Watku_Okien(Sub()
                            Using okno = Nowe_Okno("Format pliku premii <CSV/XLS>", "CSV", "Importuj premie jako aktualizację <Tak/Nie>", "Nie", "Ilość dodatków (1-8)", "2", "Czy plik premii zawiera symbol listy płac <Tak/Nie>", "Tak")
                                okno.RadioButton_Dodatki.Checked = True
-                               Dim plik = "Jan Kowalski;150.5;200;01.2024;LP" & vbLf & "Jan Nieznany;1;2;01.2024;LP"
+                               Dim plik = "Jan Kowalski;150.5;200;01.2024;LP" & vbLf & "Jan Nieznany;1;2;01.2024;LP" & vbLf & "Anna Nowak;;7;01.2024;LP"
                                Wczytaj(okno, plik)
                                Assert.Equal({"Lp", "pracownik", "dod1 Nagroda sprint 1", "dod2 Nagroda sprint 2", "okres", "lista"}, okno.dt.Columns.Cast(Of DataColumn).Select(Function(k) k.ColumnName))
                                Importuj(okno)
-                               Assert.Equal({"zaimportowano", "pominięto!" & vbNewLine & "brak pracownika"}, Statusy(okno))
+                               Assert.Equal({"zaimportowano", "pominięto!" & vbNewLine & "brak pracownika", "niepowodzenie"}, Statusy(okno))
+                               ' Pusta wartość premii nie zostawia dodatku bez historii.
+                               Assert.Equal("Nagroda sprint 2 7.00", Wartosc("SELECT string_agg(DOD_Nazwa || ' ' || coalesce(DOH_Wartosc1::text, '-'), '; ') FROM cdn.Dodatki LEFT JOIN cdn.DodatkiHist ON DOH_DodId = DOD_DodId WHERE DOD_PraId = 2"))
                                Assert.Equal("Nagroda sprint 1 150.50 2024-01-01 2024-01-31 LP; Nagroda sprint 2 200.00 2024-01-01 2024-01-31 LP",
                                             Wartosc("SELECT string_agg(DOD_Nazwa || ' ' || DOH_Wartosc1 || ' ' || to_char(DOH_WaznyOd, 'YYYY-MM-DD') || ' ' || to_char(DOH_WaznyDo, 'YYYY-MM-DD') || ' ' || DDf_Symbol, '; ' ORDER BY DOD_Nazwa) FROM cdn.Dodatki JOIN cdn.DodatkiHist ON DOH_DodId = DOD_DodId JOIN cdn.DokDefinicje ON DDf_DDfID = DOH_ListaPlacSymbol WHERE DOD_PraId = 1"))
 
                                Wczytaj(okno, plik)
                                Importuj(okno)
                                Assert.Equal("isnieje premia : Nagroda sprint 1" & vbNewLine & "w tym okresie" & vbNewLine & "isnieje premia : Nagroda sprint 2" & vbNewLine & "w tym okresie", Statusy(okno)(0).Trim())
-                               Assert.Equal(2L, Wartosc("SELECT count(*) FROM cdn.DodatkiHist"))
+                               Assert.Equal(3L, Wartosc("SELECT count(*) FROM cdn.DodatkiHist"))
                            End Using
                        End Sub)
     End Sub
@@ -80,16 +82,20 @@ Public Class TestyImportu
     <Fact>
     Public Sub Premia_jako_aktualizacja_zamyka_poprzedni_okres_i_dodaje_nowy()
         Na_Watku_Okien(Sub()
-                           Using okno = Nowe_Okno("Format pliku premii <CSV/XLS>", "CSV", "Importuj premie jako aktualizację <Tak/Nie>", "Tak", "Ilość dodatków (1-8)", "1", "Czy plik premii zawiera symbol listy płac <Tak/Nie>", "Nie")
+                           Using okno = Nowe_Okno("Format pliku premii <CSV/XLS>", "CSV", "Importuj premie jako aktualizację <Tak/Nie>", "Tak", "Ilość dodatków (1-8)", "1", "Czy plik premii zawiera symbol listy płac <Tak/Nie>", "Tak")
                                okno.RadioButton_Dodatki.Checked = True
-                               Wczytaj(okno, "Jan Kowalski;100;01.2024")
+                               Wczytaj(okno, "Jan Kowalski;100;01.2024;LP")
                                Importuj(okno)
-                               Wczytaj(okno, "Jan Kowalski;120;02.2024")
+                               Wczytaj(okno, "Jan Kowalski;120;02.2024;LP")
                                Importuj(okno)
                                Assert.Equal({"zaimportowano"}, Statusy(okno))
+                               ' Pusta wartość nie zamyka obowiązującego okresu.
+                               Wczytaj(okno, "Jan Kowalski;;03.2024;LP")
+                               Importuj(okno)
+                               Assert.Equal({"niepowodzenie"}, Statusy(okno))
                                Assert.Equal(1L, Wartosc("SELECT count(*) FROM cdn.Dodatki"))
-                               Assert.Equal("100.00 1900-01-01 2024-01-31; 120.00 2024-02-01 2999-12-31",
-                                            Wartosc("SELECT string_agg(DOH_Wartosc1 || ' ' || to_char(DOH_OkresOd, 'YYYY-MM-DD') || ' ' || to_char(DOH_OkresDo, 'YYYY-MM-DD'), '; ' ORDER BY DOH_DohId) FROM cdn.DodatkiHist"))
+                               Assert.Equal("100.00 1900-01-01 2024-01-31 LP; 120.00 2024-02-01 2999-12-31 LP",
+                                            Wartosc("SELECT string_agg(DOH_Wartosc1 || ' ' || to_char(DOH_OkresOd, 'YYYY-MM-DD') || ' ' || to_char(DOH_OkresDo, 'YYYY-MM-DD') || ' ' || coalesce(DDf_Symbol, '-'), '; ' ORDER BY DOH_DohId) FROM cdn.DodatkiHist LEFT JOIN cdn.DokDefinicje ON DDf_DDfID = DOH_ListaPlacSymbol"))
                            End Using
                        End Sub)
     End Sub
@@ -97,13 +103,14 @@ Public Class TestyImportu
     <Fact>
     Public Sub Premie_z_arkusza_XLSX()
         Na_Watku_Okien(Sub()
-                           Using okno = Nowe_Okno("Format pliku premii <CSV/XLS>", "XLS", "Importuj premie jako aktualizację <Tak/Nie>", "Nie", "Ilość dodatków (1-8)", "2", "Czy plik premii zawiera symbol listy płac <Tak/Nie>", "Nie")
+                           Using okno = Nowe_Okno("Format pliku premii <CSV/XLS>", "XLS", "Importuj premie jako aktualizację <Tak/Nie>", "Tak", "Ilość dodatków (1-8)", "2", "Czy plik premii zawiera symbol listy płac <Tak/Nie>", "Nie")
                                okno.RadioButton_Dodatki.Checked = True
                                Wczytaj(okno, Path.Combine(AppContext.BaseDirectory, "premie.xlsx"), ".xlsx")
                                Assert.Equal({"Jan Kowalski", "150.5", "200", "01.2024"}, {"pracownik", "dod1 Nagroda sprint 1", "dod2 Nagroda sprint 2", "okres"}.Select(Function(k) okno.dt.Rows(0)(k).ToString()))
                                Importuj(okno)
-                               Assert.Equal({"zaimportowano", "pominięto!" & vbNewLine & "brak pracownika"}, Statusy(okno))
-                               Assert.Equal("150.50 200.00", Wartosc("SELECT string_agg(DOH_Wartosc1::text, ' ' ORDER BY DOH_Wartosc1) FROM cdn.DodatkiHist"))
+                               Assert.Equal({"zaimportowano", "pominięto!" & vbNewLine & "brak pracownika", "niepowodzenie"}, Statusy(okno))
+                               Assert.Equal("30.00 150.50 200.00", Wartosc("SELECT string_agg(DOH_Wartosc1::text, ' ' ORDER BY DOH_Wartosc1) FROM cdn.DodatkiHist"))
+                               Assert.Equal(3L, Wartosc("SELECT count(*) FROM cdn.Dodatki"))
                            End Using
                        End Sub)
     End Sub
