@@ -242,15 +242,16 @@ Public Class Form1
             "Data Source=" & OpenFileDialog1.FileName & ";" &
             "Extended Properties='Excel 12.0;HDR=YES';"
                             Dim Query As String = "SELECT * FROM [premie$]"
-                            Dim cn As New OleDbConnection(connectionString)
-                            cn.Open()
-                            Dim cmd As New OleDbCommand(Query, cn)
-                            Dim da As New OleDbDataAdapter(cmd)
-                            da.Fill(dbtabela)
-                            da.Dispose()
-                            cmd.Dispose()
-                            cn.Close()
-                            cn.Dispose()
+                            Using cn As New OleDbConnection(connectionString)
+                                cn.Open()
+                                Dim cmd As New OleDbCommand(Query, cn)
+                                Dim da As New OleDbDataAdapter(cmd)
+                                da.Fill(dbtabela)
+                                da.Dispose()
+                                cmd.Dispose()
+                                cn.Close()
+                                cn.Dispose()
+                            End Using
                             a = 0
                             For Each dr3 As DataRow In dbtabela.Rows
                                 a += 1
