@@ -62,6 +62,8 @@ Public Class Form1
         MyApp_Par_Dodatkowe.AddNew("Format pliku premii <CSV/XLS>", "CSV", "", {"CSV", "XLS"})
         MyApp_Par_Dodatkowe.AddNew("Importuj premie jako aktualizację <Tak/Nie>", "Tak", "", {"Tak", "Nie"})
         MyApp_Par_Dodatkowe.AddNew("Adres API HRAppki", _www, "")
+        MyApp_Par_Dodatkowe.AddNew("Login HRAppki", "import@firma.example", "")
+        MyApp_Par_Dodatkowe.AddNew("Hasło HRAppki", "<PASSWORD>", "")
         _Bledy_Do_Statusu = True
         _Bledy_Do_Logu = True
 
@@ -609,7 +611,7 @@ Public Class Form1
         Try
             _www = JK_LastChar(Rejestr_Odczytaj("Adres API HRAppki"), "/")
 
-            If Auth("import@firma.example", "<PASSWORD>", 1) = True Then
+            If Auth(Rejestr_Odczytaj("Login HRAppki"), Rejestr_Odczytaj("Hasło HRAppki"), 1) = True Then
                 _Last_Json = _Last_Json
                 Dim employees_List = Employees_Get_List("2020-07-10 10:00:00", 1000, 0)
                 _Last_Json = _Last_Json

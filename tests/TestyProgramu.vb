@@ -26,7 +26,7 @@ Public Class TestyProgramu
                                             format.SelectedItem = "XLS"
                                             opcje.AcceptButton.PerformClick()
                                         End Sub)
-                               Assert.Equal(2 + 14, nazwy.Length)
+                               Assert.Equal(2 + 16, nazwy.Length)
                                Assert.Contains("Nagroda sprint 1", nazwy)
                                Assert.Equal("XLS", Rejestr_Odczytaj("Format pliku premii <CSV/XLS>"))
                            End Using

@@ -22,7 +22,7 @@ Public Class TestySynchronizacji
 
     <Fact>
     Public Sub Pierwsze_uruchomienie_dodaje_pracownikow_i_umowy_a_drugie_je_pomija()
-        Na_Watku_Okien(Sub() Nowe_Okno().Dispose())
+        Na_Watku_Okien(Sub() Nowe_Okno("Hasło HRAppki", "<PASSWORD>").Dispose())
         CDNPrac.Pracownicy.Dodani.Clear()
         Dim dane = Path.Combine(AppContext.BaseDirectory, "dane.json")
 
@@ -47,10 +47,8 @@ Public Class TestySynchronizacji
 
     <Fact>
     Public Sub Bledne_haslo_konczy_sie_bledem_logowania()
-        Na_Watku_Okien(Sub() Nowe_Okno().Dispose())
-        Dim dane = Path.Combine(Folder, "zle_haslo.json")
-        File.WriteAllText(dane, File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "dane.json")).Replace("<PASSWORD>", "inne"))
-        Dim linie = Synchronizuj(dane)
+        Na_Watku_Okien(Sub() Nowe_Okno("Hasło HRAppki", "inne").Dispose())
+        Dim linie = Synchronizuj(Path.Combine(AppContext.BaseDirectory, "dane.json"))
         Assert.Contains(linie, Function(l) l.StartsWith("Błąd logowania! Last_Json: "))
         Assert.Equal("Koniec importu (są błędy!)", linie.Last())
         Assert.Equal(0L, Wartosc("SELECT count(*) FROM JK_HRappka_Umowy"))
