@@ -683,7 +683,7 @@ Public Class Form1
                                 If Not IsNothing(i2employees_List) Then
 
                                     For Each kontrakty In i2employees_List("contracts")
-                                        Dim drID() As DataRow = tablica.Select("HRappka_Umowy_UmowaID = " & kontrakty("cuc_id") & " and HRappka_Umowy_DataModyfikacji <= '" & Format(CDate(kontrakty("cuc_last_update_time")), "yyyy-MM-dd HH:mm:ss") & "'")
+                                        Dim drID() As DataRow = tablica.Select("HRappka_Umowy_UmowaID = " & kontrakty("cuc_id") & " and HRappka_Umowy_DataModyfikacji >= '" & Format(CDate(kontrakty("cuc_last_update_time")), "yyyy-MM-dd HH:mm:ss") & "'")
                                         If drID.Length = 0 Then
                                             Dim pom2() As Object = {}
                                             _Last_Json = _Last_Json

@@ -43,6 +43,13 @@ Public Class TestySynchronizacji
         Assert.Equal(4, linie.Count(Function(l) l.StartsWith("Pomijam umowę (cuc_id: 50")))
         Assert.Equal(2, CDNPrac.Pracownicy.Dodani.Count)
         Assert.Equal(4L, Wartosc("SELECT count(*) FROM JK_HRappka_Umowy"))
+
+        ' Umowa zmieniona w HRAppce po imporcie jest dodawana ponownie, pozostałe dalej pomijane.
+        Dim zmienione = Path.Combine(Folder, "zmieniona_umowa.json")
+        File.WriteAllText(zmienione, File.ReadAllText(dane).Replace("2020-07-01 10:00:00", "2020-09-01 10:00:00"))
+        linie = Synchronizuj(zmienione)
+        Assert.Contains(linie, Function(l) l.StartsWith("Dodano umowę (cuc_id: 501 "))
+        Assert.Equal(3, linie.Count(Function(l) l.StartsWith("Pomijam umowę (cuc_id: 50")))
     End Sub
 
     <Fact>
