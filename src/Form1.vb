@@ -712,6 +712,7 @@ Public Class Form1
             End If
         Catch ex As Exception
             Module_JK_Funkcje.oo()
+            Wylogowanie_Z_Optimy(Me)
             Form_Status_Dodaj_Opis("#CBłąd importu danych! " & ex.Message)
             LOG_Zapisz_do_LOGu("Błąd importu danych! " & ex.Message)
         End Try
