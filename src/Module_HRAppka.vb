@@ -30,7 +30,8 @@ Public Module Module_HRAppka
             LOG_Zapisz_do_LOGu("Logowanie do HRAppki...", "", "Ścieżka do plików LOG")
 
             ' Set up the request
-            Dim _JSON As Object = _POST_GET("api/auth", "{""email"": """ & _email.Trim & """,""password"": """ & _Pass.Trim & """}", True)
+            Dim _Tekst_JSON As New System.Web.Script.Serialization.JavaScriptSerializer()
+            Dim _JSON As Object = _POST_GET("api/auth", "{""email"": " & _Tekst_JSON.Serialize(_email.Trim) & ",""password"": " & _Tekst_JSON.Serialize(_Pass.Trim) & "}", True)
             ' If the login failed, _POST_GET has returned an empty ArrayList or Nothing, and this
             ' lookup throws. The Catch below turns that into a False result rather than an error
             ' for the caller.
