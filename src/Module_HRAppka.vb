@@ -9,7 +9,7 @@ Public Module Module_HRAppka
 #Region "Zmienne ONLY dla tego modułu"
     ''' <summary>
     ''' Module-wide state shared by every call: the base address, the token set by Auth, the scheme
-    ''' prefix added in _POST_GET, and the last raw reply or error text.
+    ''' prefix sent before the token, and the last raw reply or error text.
     ''' </summary>
     Public _www As String = "https://app.hrappka.pl/", _API_KEY As String = "", _API_KEY_prefix As String = "Bearer ", _Last_Json As String = ""
 #End Region
@@ -104,14 +104,14 @@ Public Module Module_HRAppka
         httpRequest.ContentType = "application/json"
         ' Requires a prior successful Auth, because the token is read from _API_KEY at the moment
         ' the request is built.
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
 
 
         ' Set up the request body
+        Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{""not_body"": """ & _Notatka & """}")
+        httpRequest.ContentLength = requestBody.Length
         Using streamWriter As StreamWriter = New StreamWriter(httpRequest.GetRequestStream())
-            Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{\""not_body\"": \""" & _Notatka & "\""}")
-            httpRequest.ContentLength = requestBody.Length
-            streamWriter.Write(requestBody)
+            streamWriter.BaseStream.Write(requestBody, 0, requestBody.Length)
             streamWriter.Close()
         End Using
 
@@ -144,7 +144,7 @@ Public Module Module_HRAppka
 
         ' Set up the content type
         httpRequest.ContentType = "application/json"
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
         ' A GET carries no body, so the length is fixed at zero and no request stream is opened.
         httpRequest.ContentLength = 0
 
@@ -165,7 +165,7 @@ Public Module Module_HRAppka
     End Function
     ''' <summary>
     ''' DODAJ TAG DO 'Kontrahent' Osoby
-    '''  'class 'tag_body' parameter is for the TAG NAME (e.g. "FAKTURA BARTER"). If the given tag already exists, it will receive the new value
+    '''  'class' parameter is for the TAG NAME (e.g. "FAKTURA BARTER"). If the given tag already exists, it will receive the new value
     '''  'tag_body 'opcjonalnie może być pusta 
     ''' </summary>
     ''' <param name="_Contractors_ID"></param>
@@ -182,14 +182,14 @@ Public Module Module_HRAppka
 
         ' Set up the content type
         httpRequest.ContentType = "application/json"
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
 
 
         ' Set up the request body
+        Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{""class"": """ & _TAG_Name & """,""tag_body"": """ & _TAG_Text & """}")
+        httpRequest.ContentLength = requestBody.Length
         Using streamWriter As StreamWriter = New StreamWriter(httpRequest.GetRequestStream())
-            Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{\""" & _TAG_Text & "\"": \""" & _TAG_Name & "\""}")
-            httpRequest.ContentLength = requestBody.Length
-            streamWriter.Write(requestBody)
+            streamWriter.BaseStream.Write(requestBody, 0, requestBody.Length)
             streamWriter.Close()
         End Using
 
@@ -220,7 +220,7 @@ Public Module Module_HRAppka
         httpRequest.Method = "POST"
         ' Set up the content type
         httpRequest.ContentType = "application/json"
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
 
         ' Set up the request body
         Using streamWriter As StreamWriter = New StreamWriter(httpRequest.GetRequestStream())
@@ -255,7 +255,7 @@ Public Module Module_HRAppka
     ''' <returns></returns>
     Public Function Employees_Get_Notes(_Employees_ID As Integer) As Object
         ' Set up the request
-        Return _POST_GET("api/contractors/notes/" & _Employees_ID, "", True)
+        Return _POST_GET("api/employees/notes/" & _Employees_ID, "", True)
     End Function
     ''' <summary>
     ''' Employee - add notes 'notatka' 
@@ -266,7 +266,7 @@ Public Module Module_HRAppka
     ''' <returns></returns>
     Public Function Employees_Add_Notes(_Employees_ID As Integer, _Notatka_Text As String) As Object
         ' Set up the request
-        Return _POST_GET("api/employees/note/" & _Employees_ID, "{\""not_body\"": \""" & _Notatka_Text & "\""}", True)
+        Return _POST_GET("api/employees/note/" & _Employees_ID, "{""not_body"": """ & _Notatka_Text & """}", True)
     End Function
     ''' <summary>
     ''' Employee -Gets tags
@@ -284,7 +284,7 @@ Public Module Module_HRAppka
     '    "status": "SUCCESS",
     '    "message": "Tag saved: FAKTURA BARTER"
     ' }
-    '''   class 'tag_body' parameter is for the TAG NAME (e.g. "FAKTURA BARTER"). If the given tag already exists, it will receive the new value
+    '''   'class' parameter is for the TAG NAME (e.g. "FAKTURA BARTER"), 'tag_body' for its value. If the given tag already exists, it will receive the new value
     ''' </summary>
     ''' <param name="_Employees_ID">employees ID</param>
     ''' <param name="_TAG_Name">TAG NAME</param>
@@ -292,7 +292,7 @@ Public Module Module_HRAppka
     ''' <returns></returns>
     Public Function Employees_Add_Tag(_Employees_ID As Integer, _TAG_Name As String, _TAG_Text As String) As Object
         ' Set up the request
-        Return _POST_GET("api/employees/tag/" & _Employees_ID, "{""tag_body"":""" & _TAG_Name & """}", True)
+        Return _POST_GET("api/employees/tag/" & _Employees_ID, "{""class"":""" & _TAG_Name & """,""tag_body"":""" & _TAG_Text & """}", True)
     End Function
 #End Region
 #Region "Settlements"
@@ -312,14 +312,14 @@ Public Module Module_HRAppka
         httpRequest.Method = "POST"
         httpRequest.ContentType = "application/json"
         httpRequest.Headers.Add("accept-charset", "utf-8")
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
 
 
         ' Set up the request body
+        Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{""settlementFrom"": """ & _settlementFrom & """,""settlementTo"": """ & _settlementTo & """,""employees"": [{""externalId"": """ & _externalId & """,""internalId"": " & _internalId & ",""amount"": " & _amount.ToString(Globalization.CultureInfo.InvariantCulture) & ",""refund"": " & _refund.ToString(Globalization.CultureInfo.InvariantCulture) & ",""deductable"": " & _deductable.ToString(Globalization.CultureInfo.InvariantCulture) & "}]}")
+        httpRequest.ContentLength = requestBody.Length
         Using streamWriter As StreamWriter = New StreamWriter(httpRequest.GetRequestStream())
-            Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{\""settlementFrom\"": \""" & _settlementFrom & "\"",\""settlementTo\"": \""" & _settlementTo & "\"",\""employees\"": [{\""externalId\"": \""" & _externalId & "\"",\""internalId\"": " & _internalId & ",\""amount\"": " & _amount & ",\""refund\"": " & _refund & ",\""deductable\"": " & _deductable & "}]}")
-            httpRequest.ContentLength = requestBody.Length
-            streamWriter.Write(requestBody)
+            streamWriter.BaseStream.Write(requestBody, 0, requestBody.Length)
             streamWriter.Close()
         End Using
 
@@ -378,14 +378,14 @@ Public Module Module_HRAppka
         Dim httpRequest As HttpWebRequest = TryCast(WebRequest.Create(JK_LastChar(_www, "/") & "api/requests/edit"), HttpWebRequest)
         httpRequest.Method = "POST"
         httpRequest.ContentType = "application/json"
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
 
 
         ' Set up the request body
+        Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{""id"": " & _id & ",""status"": """ & _status & """,""number"": """ & _number & """,""description"": """ & _description & """,""contractor_fkey"": " & _contractor_fkey & ",""start_date"": """ & _start_date & """,""end_date"": """ & _end_date & """,""locality"": """ & _locality & """,""name"": """ & _name & """,""short_description"": """ & _short_description & """,""work_hours_from"": """ & _work_hours_from & """,""work_hours_to"": """ & _work_hours_to & """}")
+        httpRequest.ContentLength = requestBody.Length
         Using streamWriter As StreamWriter = New StreamWriter(httpRequest.GetRequestStream())
-            Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{\""id\"": " & _id & ",\""status\"": \""" & _status & "\"",\""number\"": \""" & _number & "\"",\""description\"": \""" & _description & "\"",\""contractor_fkey\"": " & _contractor_fkey & ",\""start_date\"": \""" & _start_date & "\"",\""end_date\"": \""" & _end_date & "\"",\""locality\"": \""" & _locality & "\"",\""name\"": \""" & _name & "\"",\""short_description\"": \""" & _short_description & "\"",\""work_hours_from\"": \""" & _work_hours_from & "\"",\""work_hours_to\"": \""" & _work_hours_to & "\""}")
-            httpRequest.ContentLength = requestBody.Length
-            streamWriter.Write(requestBody)
+            streamWriter.BaseStream.Write(requestBody, 0, requestBody.Length)
             streamWriter.Close()
         End Using
 
@@ -412,14 +412,14 @@ Public Module Module_HRAppka
         Dim httpRequest As HttpWebRequest = TryCast(WebRequest.Create(JK_LastChar(_www, "/") & "api/requests/edit-position"), HttpWebRequest)
         httpRequest.Method = "POST"
         httpRequest.ContentType = "application/json"
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
 
 
         ' Set up the request body
+        Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{""request_id"": " & _request_id & ",""id"": " & _id & ",""contractor_position_id"": " & _contractor_position_id & ",""name"": """ & _name & """,""places_count"": " & _places_count & ",""description"": """ & _description & """,""requirements"": """ & _requirements & """,""contract_type"": """ & _contract_type & """,""work_type"": """ & _work_type & """,""from"": """ & _from & """,""to"": """ & _to & """}")
+        httpRequest.ContentLength = requestBody.Length
         Using streamWriter As StreamWriter = New StreamWriter(httpRequest.GetRequestStream())
-            Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{\""request_id\"": " & _request_id & ",\""id\"": " & _id & ",\""contractor_position_id\"": " & _contractor_position_id & ",\""name\"": \""" & _name & "\"",\""places_count\"": " & _places_count & ",\""description\"": \""" & _description & "\"",\""requirements\"": \""" & _requirements & "\"",\""contract_type: " & _contract_type & "\"": \""\"",\""work_type\"": \""" & _work_type & "\"",\""from\"": \""" & _from & "\"",\""to\"": \""" & _to & "\""}")
-            httpRequest.ContentLength = requestBody.Length
-            streamWriter.Write(requestBody)
+            streamWriter.BaseStream.Write(requestBody, 0, requestBody.Length)
             streamWriter.Close()
         End Using
 
@@ -470,14 +470,14 @@ Public Module Module_HRAppka
         Dim httpRequest As HttpWebRequest = TryCast(WebRequest.Create(JK_LastChar(_www, "/") & "api/employees/calendar"), HttpWebRequest)
         httpRequest.Method = "POST"
         httpRequest.ContentType = "application/json"
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
 
 
         ' Set up the request body
+        Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{""usr_id"": " & _usr_id & ",""get_for_all_employees"": " & IIf(_get_for_all_employees, "1", "0") & ",""modifiedAfter"": """ & _modifiedAfter & """,""start"": """ & _start & """,""end"": """ & _end & """,""type"": " & _type & ",""REAL"": " & _REAL & ",""limit"": " & _limit & ",""offset"": " & _offset & "}")
+        httpRequest.ContentLength = requestBody.Length
         Using streamWriter As StreamWriter = New StreamWriter(httpRequest.GetRequestStream())
-            Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{\""usr_id\"": " & _usr_id & ",\""get_for_all_employees\"": " & IIf(_get_for_all_employees, "1", "0") & ",\""modifiedAfter\"": \""" & _modifiedAfter & "\"",\""start\"": \""" & _start & "\"",\""end\"": \""" & _end & "\"",\""type\"": " & _type & "\""REAL\""" & _REAL & ",\""limit\"": " & _limit & ",\""offset\"": " & _offset & "}")
-            httpRequest.ContentLength = requestBody.Length
-            streamWriter.Write(requestBody)
+            streamWriter.BaseStream.Write(requestBody, 0, requestBody.Length)
             streamWriter.Close()
         End Using
 
@@ -495,7 +495,7 @@ Public Module Module_HRAppka
     End Function
 
     Public Function Calendar_Get_Employee_Calendar_Agregate(_modifiedAfter As String, _start As String, _end As String) As Object
-        Return _POST_GET("api/apartments/list", "modifiedAfter=" & _modifiedAfter & " &start=" & _start & "&end=" & _end, True)
+        Return _POST_GET("api/employees/calendar-aggregate", "modifiedAfter=" & _modifiedAfter & "&start=" & _start & "&end=" & _end, False)
     End Function
 #End Region
 #Region "Apartments...."
@@ -513,21 +513,21 @@ Public Module Module_HRAppka
     Public Function Invoices_Get_List(_modifiedAfter As String, _limit As Integer, _offset As Integer) As Object
         ' Set up the request
 
-        Return _POST_GET("api/cars/list", "modifiedAfter=" & _modifiedAfter & "&limit=" & _limit & "&offset=" & _offset, False)
+        Return _POST_GET("api/invoices/list", "modifiedAfter=" & _modifiedAfter & "&limit=" & _limit & "&offset=" & _offset, False)
     End Function
     Public Function Invoices_Get_Full_Data(_number As String, _withAllocation As Boolean) As String
         ' Set up the request
         Dim httpRequest As HttpWebRequest = TryCast(WebRequest.Create(JK_LastChar(_www, "/") & "api/invoices/get"), HttpWebRequest)
         httpRequest.Method = "POST"
         httpRequest.ContentType = "application/json"
-        httpRequest.Headers.Add("authorization", _API_KEY)
+        httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
 
 
         ' Set up the request body
+        Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{""ids"": ""array[" & _number & "]"",""withAllocation"": " & IIf(_withAllocation, "true", "false") & "}")
+        httpRequest.ContentLength = requestBody.Length
         Using streamWriter As StreamWriter = New StreamWriter(httpRequest.GetRequestStream())
-            Dim requestBody As Byte() = System.Text.Encoding.UTF8.GetBytes("{\""ids\"": \""array[" & _number & "]\"",\""withAllocation\"": " & IIf(_withAllocation, "true", "false") & "}")
-            httpRequest.ContentLength = requestBody.Length
-            streamWriter.Write(requestBody)
+            streamWriter.BaseStream.Write(requestBody, 0, requestBody.Length)
             streamWriter.Close()
         End Using
 

@@ -103,13 +103,17 @@ Public Module Wspolne
 
     ''' <summary>Serwer HRAppki (stubs/HRAppka) na wolnym porcie z podanym plikiem danych; parametr adresu wskazuje na niego.</summary>
     Public Function Serwer_HRAppki(dane As String) As Process
-        Dim gniazdo As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        gniazdo.Start()
-        Dim port As Integer = CType(gniazdo.LocalEndpoint, Net.IPEndPoint).Port
-        gniazdo.Stop()
+        Dim port As Integer = Wolny_Port()
         Dim serwer As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppContext.BaseDirectory, "HRAppkaSerwer.exe") & """ " & port & " """ & dane & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         serwer.StandardOutput.ReadLine()
         Rejestr_Zapisz("Adres API HRAppki", "http://127.0.0.1:" & port & "/")
         Return serwer
+    End Function
+
+    Public Function Wolny_Port() As Integer
+        Dim gniazdo As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        gniazdo.Start()
+        Wolny_Port = CType(gniazdo.LocalEndpoint, Net.IPEndPoint).Port
+        gniazdo.Stop()
     End Function
 End Module
