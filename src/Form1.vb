@@ -162,9 +162,8 @@ Public Class Form1
                 ElseIf RadioButton_Stawki.Checked = True Then
                     dt.Columns.Add("akronim", Type.GetType("System.String"))
                     dt.Columns.Add("stawka", Type.GetType("System.String"))
-                    Dim encd As Encoding = Encoding.Default
                     Using MyReader As New Microsoft.VisualBasic.FileIO.  _
-                        TextFieldParser(OpenFileDialog1.FileName, encd)
+                        TextFieldParser(OpenFileDialog1.FileName, Encoding.Default)
                         MyReader.TextFieldType = FileIO.FieldType.Delimited
                         MyReader.SetDelimiters(";")
                         Dim currentRow As String()
@@ -226,11 +225,11 @@ Public Class Form1
                    
                 Else
                     Label_Ostatnio.Text = "dodatki płacowe z pliku : " & OpenFileDialog1.FileName
-                    Dim od As Integer
-                    od = Rejestr_Odczytaj("Ilość dodatków (1-8)")
+                    Dim ilosc_dodatkow As Integer
+                    ilosc_dodatkow = Rejestr_Odczytaj("Ilość dodatków (1-8)")
 
-                    Dim pliklibr As Boolean = (Rejestr_Odczytaj("Czy plik premii zawiera symbol listy płac <Tak/Nie>").ToString.Trim.ToUpper = "TAK")
-                    For i As Integer = 1 To od
+                    Dim czy_symbol_listy As Boolean = (Rejestr_Odczytaj("Czy plik premii zawiera symbol listy płac <Tak/Nie>").ToString.Trim.ToUpper = "TAK")
+                    For i As Integer = 1 To ilosc_dodatkow
                         dt.Columns.Add("dod" & i & " " & Rejestr_Odczytaj("Dodatek " & i), Type.GetType("System.String"))
                     Next
                     dt.Columns.Add("okres", Type.GetType("System.String"))
@@ -251,8 +250,6 @@ Public Class Form1
                                 da.Fill(dbtabela)
                                 da.Dispose()
                                 cmd.Dispose()
-                                cn.Close()
-                                cn.Dispose()
                             End Using
                             a = 0
                             For Each dr3 As DataRow In dbtabela.Rows
@@ -260,13 +257,13 @@ Public Class Form1
                                 dt.Rows.Add()
                                 dt.Rows(dt.Rows.Count - 1)("Lp") = a
                                 dt.Rows(dt.Rows.Count - 1)("pracownik") = dr3(0)
-                                Dim iix As Integer = 1
-                                For iix = 1 To od
-                                    dt.Rows(dt.Rows.Count - 1).Item("dod" & iix & " " & Rejestr_Odczytaj("Dodatek " & iix)) = dr3(iix)
+                                Dim kolumna As Integer = 1
+                                For kolumna = 1 To ilosc_dodatkow
+                                    dt.Rows(dt.Rows.Count - 1).Item("dod" & kolumna & " " & Rejestr_Odczytaj("Dodatek " & kolumna)) = dr3(kolumna)
                                 Next
-                                dt.Rows(dt.Rows.Count - 1)("okres") = dr3(iix)
-                                If pliklibr = True Then
-                                    dt.Rows(dt.Rows.Count - 1)("lista") = dr3(iix + 1)
+                                dt.Rows(dt.Rows.Count - 1)("okres") = dr3(kolumna)
+                                If czy_symbol_listy = True Then
+                                    dt.Rows(dt.Rows.Count - 1)("lista") = dr3(kolumna + 1)
                                 End If
                             Next
                             Button_Zapisz.Enabled = True
@@ -290,13 +287,13 @@ Public Class Form1
                                     dt.Rows.Add()
                                     dt.Rows(dt.Rows.Count - 1)("Lp") = a
                                     dt.Rows(dt.Rows.Count - 1)("pracownik") = currentRow(0)
-                                    Dim iix As Integer = 1
-                                    For iix = 1 To od
-                                        dt.Rows(dt.Rows.Count - 1).Item("dod" & iix & " " & Rejestr_Odczytaj("Dodatek " & iix)) = currentRow(iix)
+                                    Dim kolumna As Integer = 1
+                                    For kolumna = 1 To ilosc_dodatkow
+                                        dt.Rows(dt.Rows.Count - 1).Item("dod" & kolumna & " " & Rejestr_Odczytaj("Dodatek " & kolumna)) = currentRow(kolumna)
                                     Next
-                                    dt.Rows(dt.Rows.Count - 1)("okres") = currentRow(iix)
-                                    If pliklibr = True Then
-                                        dt.Rows(dt.Rows.Count - 1)("lista") = currentRow(iix + 1)
+                                    dt.Rows(dt.Rows.Count - 1)("okres") = currentRow(kolumna)
+                                    If czy_symbol_listy = True Then
+                                        dt.Rows(dt.Rows.Count - 1)("lista") = currentRow(kolumna + 1)
                                     End If
 
                                 Catch ex As Microsoft.VisualBasic.FileIO.  _
