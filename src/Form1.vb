@@ -12,7 +12,7 @@ Public Class Form1
 #Disable Warning IDE1006 ' Naming Styles
     Public dt As New DataTable
 #Enable Warning IDE1006 ' Naming Styles
-    Public _Importuj_Jako_Aktualizacja As String = ""
+    Public _Importuj_Jako_Aktualizacja As Boolean = False
 
     Private Sub Button_Plik_Click(sender As Object, e As EventArgs) Handles Button_Plik.Click
         If RadioButton_Dodatki.Checked = True Then
@@ -319,9 +319,7 @@ Public Class Form1
     Private Sub Button_Zapisz_Click(sender As Object, e As EventArgs) Handles Button_Zapisz.Click
         If JK_Czy_Demo() = False Then
             If Not TypeOf dt.Columns("status") Is DataColumn Then
-                Dim oColumn4 As DataColumn
-                oColumn4 = New DataColumn("status")
-                dt.Columns.Add(oColumn4)
+                dt.Columns.Add("status")
                 DataGridView1.DataSource = Nothing
                 DataGridView1.DataSource = dt
             End If
@@ -384,12 +382,9 @@ Public Class Form1
                                 Dim nbTnbId As Integer = dt3.Rows(0).Item("TNB_TnbId")
                                 czasod = Format(CDate(dr("od")), "yyyy-MM-dd") & " 00:00:00"
                                 czasdo = Format(CDate(dr("do")), "yyyy-MM-dd") & " 00:00:00"
-                                Dim nazwa As String = dt3.Rows(0).Item("TNB_Nazwa")
-                                Dim symbolid As Integer = dt3.Rows(0).Item("TNB_TnbId")
                                 Dim czasodt, czasdot As String
                                 czasodt = Format(CDate(dr("od")), "yyyy-MM-dd") & " 00:00:00"
                                 czasdot = Format(CDate(dr("do")), "yyyy-MM-dd") & " 00:00:00"
-                                Dim komentarz1 As String = "''"
                                 Dim typ1Minuty As Integer = 1
                                 Dim OdbiorUrlopu As Integer = 1
                                 com = "exec CDN.PracModyfikujNieobecnosc   " & praId & ",'" & czas & "',NULL," & nbTnbId & ",'" & czasod & "','" & czasdo & "','Zapis powstał przy użyciu Import DorreLor',22,'" & czasodt & "','" & czasdot & "','',"  & typ1Minuty & "," & OdbiorUrlopu
@@ -427,7 +422,7 @@ Public Class Form1
 
                     Dim dod_zap As String = ""
                     Dim dodh_zap As String = ""
-                    Dim pliklibr As Boolean = (Rejestr_Odczytaj("Czy plik premii zawiera symbol listy płac <Tak/Nie>").ToString.Trim.ToUpper = "TAK")
+                    Dim czy_symbol_listy As Boolean = (Rejestr_Odczytaj("Czy plik premii zawiera symbol listy płac <Tak/Nie>").ToString.Trim.ToUpper = "TAK")
 
                     For Each dr As DataRow In dt.Rows
                         Dim pom_status As String = "zaimportowano"
@@ -442,27 +437,27 @@ Public Class Form1
                                         dod_zap = dt2.Rows(0)("PRE_PraId") & ",'" & dt3.Rows(0)("TWP_Nazwa") & "',NULL,0"
 
                                         If _Importuj_Jako_Aktualizacja = False Then
-                                            Dim col1 As String = Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01"
-                                            Dim Dateee As Date = CDate(col1).AddMonths(1).AddDays(-1)
-                                            waznydo = Format(Dateee, "yyyy-MM-dd")
+                                            Dim poczatek_okresu As String = Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01"
+                                            Dim koniec_okresu As Date = CDate(poczatek_okresu).AddMonths(1).AddDays(-1)
+                                            waznydo = Format(koniec_okresu, "yyyy-MM-dd")
                                             Dim dt4 As DataTable = Tabela_Select("*", "CDN.Dodatki INNER JOIN CDN.DodatkiHist ON CDN.Dodatki.DOD_DodId = CDN.DodatkiHist.DOH_DodId", "(CDN.Dodatki.DOD_PraId =" & dt2.Rows(0)("PRE_PraId") & ") AND (CDN.Dodatki.DOD_Nazwa = '" & dt3.Rows(0)("TWP_Nazwa") & "') AND (CDN.DodatkiHist.DOH_WaznyOd = CONVERT(DATETIME, '" & Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01 00:00:00', 102)) AND (CDN.DodatkiHist.DOH_WaznyDo = CONVERT(DATETIME, '" & waznydo & " 00:00:00', 102))")
                                             If dt4.Rows.Count = 0 Then 'nie znaleziono premii
                                                 Dim wartosc As String = dr(column.ColumnName).ToString
                                                 Dim wartoscSql As String = ""
                                                 Dim poprawnaWartosc As Boolean = Liczba_SQL(wartosc, wartoscSql)
-                                                Dim dodid_nowy1 As Integer = If(poprawnaWartosc, Tabela_Insert("CDN.Dodatki", dod_kol, dod_zap, "DOD_DodId", "DOD_DodId"), 0)
-                                                If dodid_nowy1 <> 0 Then
-                                                    col1 = Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01"
-                                                    Dateee = CDate(col1).AddMonths(1).AddDays(-1)
-                                                    waznydo = Format(Dateee, "yyyy-MM-dd")
-                                                    Dim istp As Object = "NULL"
-                                                    If pliklibr = True Then
+                                                Dim dodid_nowy As Integer = If(poprawnaWartosc, Tabela_Insert("CDN.Dodatki", dod_kol, dod_zap, "DOD_DodId", "DOD_DodId"), 0)
+                                                If dodid_nowy <> 0 Then
+                                                    poczatek_okresu = Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01"
+                                                    koniec_okresu = CDate(poczatek_okresu).AddMonths(1).AddDays(-1)
+                                                    waznydo = Format(koniec_okresu, "yyyy-MM-dd")
+                                                    Dim id_listy As Object = "NULL"
+                                                    If czy_symbol_listy = True Then
                                                         Dim dt6 As DataTable = Tabela_Select("DDf_DDfID", "CDN.DokDefinicje", "(DDf_Klasa = 600) AND (DDf_Symbol = '" & dr("lista").ToString.Replace("'", "''") & "')")
                                                         If dt6.Rows.Count > 0 Then
-                                                            istp = dt6.Rows(0)("DDf_DDfID")
+                                                            id_listy = dt6.Rows(0)("DDf_DDfID")
                                                         End If
                                                     End If
-                                                    dodh_zap = dodid_nowy1 & "," & dt3.Rows(0)("TWP_TwpId") & "," & istp & ",'" & dt3.Rows(0)("TWP_Nazwa") & "','1900-01-01 00:00:00','2999-12-31 00:00:00','" & Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01 00:00:00','" & waznydo & " 00:00:00'," & wartoscSql & ",0,'','',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "','ADMIN','Administrator','ADMIN','Administrator'"
+                                                    dodh_zap = dodid_nowy & "," & dt3.Rows(0)("TWP_TwpId") & "," & id_listy & ",'" & dt3.Rows(0)("TWP_Nazwa") & "','1900-01-01 00:00:00','2999-12-31 00:00:00','" & Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01 00:00:00','" & waznydo & " 00:00:00'," & wartoscSql & ",0,'','',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "','ADMIN','Administrator','ADMIN','Administrator'"
                                                     If poprawnaWartosc AndAlso Tabela_Insert("CDN.DodatkiHist", dodh_kol, dodh_zap, " DOH_DohId", " DOH_DohId") <> 0 Then
                                                         dr("status") = pom_status
                                                     Else
@@ -482,25 +477,23 @@ Public Class Form1
 
                                             Dim dt4 As DataTable = Tabela_Select(" top(1) *", "CDN.Dodatki INNER JOIN CDN.DodatkiHist ON CDN.Dodatki.DOD_DodId = CDN.DodatkiHist.DOH_DodId", "(CDN.Dodatki.DOD_PraId =" & dt2.Rows(0)("PRE_PraId") & ") AND (CDN.Dodatki.DOD_Nazwa = '" & dt3.Rows(0)("TWP_Nazwa") & "') ", "DOH_DohId DESC")
 
-                                            Dim istp As Object = "NULL"
+                                            Dim id_listy As Object = "NULL"
                                             Dim wartosc As String = dr(column.ColumnName).ToString
                                             Dim wartoscSql As String = ""
                                             Dim poprawnaWartosc As Boolean = Liczba_SQL(wartosc, wartoscSql)
                                             Dim waznyod As String
-                                            Dim col1 As String
-                                            col1 = Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01"
-                                            Dim Dateee As Date = CDate(col1).AddMonths(1).AddDays(-1)
-                                            waznydo = Format(Dateee, "yyyy-MM-dd")
+                                            Dim poczatek_okresu As String
+                                            poczatek_okresu = Mid(dr("okres"), 4, 4) & "-" & Mid(dr("okres"), 1, 2) & "-01"
+                                            Dim koniec_okresu As Date = CDate(poczatek_okresu).AddMonths(1).AddDays(-1)
+                                            waznydo = Format(koniec_okresu, "yyyy-MM-dd")
                                             waznyod = "1900-01-01"
-                                            Dim dataod As String = "2999-12-31"
                                             Dim DOH_DohId As Integer = -1
                                             Dim dodid_nowy As Integer
 
                                             If dt4.Rows.Count <> 0 Then 'istnieje premia - sprawdzic czy znalezione jest aktualne
                                                 dodid_nowy = dt4.Rows(0)("DOD_DodID")
 
-                                                waznyod = col1
-                                                dataod = CDate(waznyod).AddMonths(1).AddDays(-1)
+                                                waznyod = poczatek_okresu
                                                 DOH_DohId = dt4.Rows(0)("DOH_DohId")
                                                 Dim dodzap As String
                                                 dodzap = "update CDN.DodatkiHist set DOH_OkresDo = '" & Format(CDate(waznyod).AddDays(-1), "yyyy-MM-dd") & "' where DOH_DohId = " & DOH_DohId
@@ -514,13 +507,13 @@ Public Class Form1
                                                     dr("status") = pom_status
                                                 End If
                                             End If
-                                            If pliklibr = True Then
+                                            If czy_symbol_listy = True Then
                                                 Dim dt6 As DataTable = Tabela_Select("DDf_DDfID", "CDN.DokDefinicje", "(DDf_Klasa = 600) AND (DDf_Symbol = '" & dr("lista").ToString.Replace("'", "''") & "')")
                                                 If dt6.Rows.Count > 0 Then
-                                                    istp = dt6.Rows(0)("DDf_DDfID")
+                                                    id_listy = dt6.Rows(0)("DDf_DDfID")
                                                 End If
                                             End If
-                                            dodh_zap = dodid_nowy & "," & dt3.Rows(0)("TWP_TwpId") & "," & istp & ",'" & dt3.Rows(0)("TWP_Nazwa") & "','" & waznyod & " 00:00:00','" & "2999-12-31 00:00:00','" & col1 & " 00:00:00','" & Format(Dateee, "yyyy-MM-dd") & " 00:00:00'," & wartoscSql & ",0,'','',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "','ADMIN','Administrator','ADMIN','Administrator'"
+                                            dodh_zap = dodid_nowy & "," & dt3.Rows(0)("TWP_TwpId") & "," & id_listy & ",'" & dt3.Rows(0)("TWP_Nazwa") & "','" & waznyod & " 00:00:00','" & "2999-12-31 00:00:00','" & poczatek_okresu & " 00:00:00','" & Format(koniec_okresu, "yyyy-MM-dd") & " 00:00:00'," & wartoscSql & ",0,'','',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "','ADMIN','Administrator','ADMIN','Administrator'"
 
 
                                             If poprawnaWartosc AndAlso Tabela_Insert("CDN.DodatkiHist", dodh_kol, dodh_zap, " DOH_DohId", " DOH_DohId") <> 0 Then
