@@ -606,13 +606,13 @@ Public Class Form1
                 Dim employees_List = Employees_Get_List("2020-07-10 10:00:00", 1000, 0)
                 _Last_Json = _Last_Json
                 If Not IsNothing(employees_List) Then
-                    Dim tablica As DataTable = Tabela_Select("*", "JK_HRappka_Umowy", "", "HRappka_Umowy_ID desc", 0)
+                    Dim tablica As DataTable = Tabela_Select("*", "JK_HRappka_Umowy", "", "HRappka_Umowy_ID desc", False)
                     If JK_CDN_LogowanieAutomatyczne("KB;DorreLor") Then
-                        For Each pracownicy As Object In employees_List("employees")
-                            Dim id As Integer = pracownicy("id")
-                            Dim Settlements_obiekt As Object = Settlements_Get("2020-08-10", "2020-08-10", id, -1)
+                        For Each pracownik As Object In employees_List("employees")
+                            Dim id As Integer = pracownik("id")
+                            Settlements_Get("2020-08-10", "2020-08-10", id, -1)
                             _Last_Json = _Last_Json
-                            Dim contractors_List = Contractors_Get_List("2020-08-11 10:00:00", 1000, 0)
+                            Contractors_Get_List("2020-08-11 10:00:00", 1000, 0)
                             _Last_Json = _Last_Json
                             Module_JK_Funkcje.oo()
                             Dim dt2 As DataTable = Tabela_Select("HRappka_Pracownicy_ID, HRappka_Pracownicy_PracownikID, HRappka_Pracownicy_DataImportu, HRappka_Pracownicy_DataModyfikacji", "JK_HRappka_Pracownicy", "HRappka_Pracownicy_PracownikID = " & id, "")
@@ -622,10 +622,10 @@ Public Class Form1
                                     If ocdn.Rows.Count = 0 Then
                                         Form_Status_Dodaj_Opis("Dodaję pracownika (ID pracownika HRappka: " & id & ") do Optimy...")
                                         LOG_Zapisz_do_LOGu("Dodaję pracownika (ID pracownika HRappka: " & id & ") do Optimy...")
-                                        Dim i3employees_List = Employees_Get_Full_Data(id)
+                                        Dim employee_Full_Data = Employees_Get_Full_Data(id)
                                         _Last_Json = _Last_Json
-                                        If Not IsNothing(i3employees_List) Then
-                                            If dodaj_pracownika(id, i3employees_List) = "" Then
+                                        If Not IsNothing(employee_Full_Data) Then
+                                            If dodaj_pracownika(id, employee_Full_Data) = "" Then
                                                 Form_Status_Dodaj_Opis("#ZDodano pracownika (ID pracownika HRappka: " & id & ") do Optimy.")
                                                 LOG_Zapisz_do_LOGu("Dodano pracownika (ID pracownika HRappka: " & id & ") do Optimy.")
                                             End If
@@ -635,7 +635,7 @@ Public Class Form1
                                             LOG_Zapisz_do_LOGu("Błąd pobrania pełnych danych pracownika (ID pracownika HRappka: " & id & ") z HRAppki!")
                                             id = -1
                                         End If
-                                        Dim i3Contractors_Notes = Contractors_Get_Notes(id)
+                                        Contractors_Get_Notes(id)
                                         _Last_Json = _Last_Json
                                         Module_JK_Funkcje.oo()
                                     Else
@@ -658,31 +658,19 @@ Public Class Form1
                                 End Try
                             End If
                             If id > -1 Then
-                                Dim i2employees_List = Contracts_Get_List("2020-06-15 00:00:00", 10000, 0, id)
+                                Dim contracts_List = Contracts_Get_List("2020-06-15 00:00:00", 10000, 0, id)
                                 _Last_Json = _Last_Json
-                                Dim max_czas As Object
-                                Dim max_czas_string As Object
-                                Try
-                                    max_czas = i2employees_List("contracts")(0)("cuc_last_update_time")
-                                    max_czas_string = i2employees_List("contracts")
-                                    Module_JK_Funkcje.oo()
-                                Catch ex As Exception
-                                    Module_JK_Funkcje.oo()
-                                End Try
                                 Module_JK_Funkcje.oo()
-                                If Not IsNothing(i2employees_List) Then
+                                If Not IsNothing(contracts_List) Then
 
-                                    For Each kontrakty In i2employees_List("contracts")
-                                        Dim drID() As DataRow = tablica.Select("HRappka_Umowy_UmowaID = " & kontrakty("cuc_id") & " and HRappka_Umowy_DataModyfikacji >= '" & Format(CDate(kontrakty("cuc_last_update_time")), "yyyy-MM-dd HH:mm:ss") & "'")
+                                    For Each umowa In contracts_List("contracts")
+                                        Dim drID() As DataRow = tablica.Select("HRappka_Umowy_UmowaID = " & umowa("cuc_id") & " and HRappka_Umowy_DataModyfikacji >= '" & Format(CDate(umowa("cuc_last_update_time")), "yyyy-MM-dd HH:mm:ss") & "'")
                                         If drID.Length = 0 Then
-                                            Dim pom2() As Object = {}
                                             _Last_Json = _Last_Json
-                                            If Not IsNothing(pom2) Then
-                                                Tabela_WykonajPolecenie("insert into JK_HRappka_Umowy (HRappka_Umowy_UmowaID,HRappka_Umowy_DataImportu,HRappka_Umowy_DataModyfikacji) values (" & kontrakty("cuc_id") & ",getdate(),'" & Format(CDate(kontrakty("cuc_last_update_time")), "yyyy-MM-dd HH:mm:ss") & "')")
-                                                Form_Status_Dodaj_Opis("Dodano umowę (cuc_id: " & kontrakty("cuc_id") & " cuc_number: " & kontrakty("cuc_number") & ") dla pracownika (id: " & pracownicy("id") & ") " & pracownicy("name") & " do Optimy pod numerem: ")
-                                            End If
+                                            Tabela_WykonajPolecenie("insert into JK_HRappka_Umowy (HRappka_Umowy_UmowaID,HRappka_Umowy_DataImportu,HRappka_Umowy_DataModyfikacji) values (" & umowa("cuc_id") & ",getdate(),'" & Format(CDate(umowa("cuc_last_update_time")), "yyyy-MM-dd HH:mm:ss") & "')")
+                                            Form_Status_Dodaj_Opis("Dodano umowę (cuc_id: " & umowa("cuc_id") & " cuc_number: " & umowa("cuc_number") & ") dla pracownika (id: " & pracownik("id") & ") " & pracownik("name") & " do Optimy pod numerem: ")
                                         Else
-                                            Form_Status_Dodaj_Opis("#SPomijam umowę (cuc_id: " & kontrakty("cuc_id") & " cuc_number: " & kontrakty("cuc_number") & ") dla pracownika (id: " & pracownicy("id") & ") " & pracownicy("name") & " - była zaimportowana dnia: " & Format(drID(0)("HRappka_Umowy_DataImportu"), "yyyy-MM-dd HH:mm:ss"), False, "", False)
+                                            Form_Status_Dodaj_Opis("#SPomijam umowę (cuc_id: " & umowa("cuc_id") & " cuc_number: " & umowa("cuc_number") & ") dla pracownika (id: " & pracownik("id") & ") " & pracownik("name") & " - była zaimportowana dnia: " & Format(drID(0)("HRappka_Umowy_DataImportu"), "yyyy-MM-dd HH:mm:ss"), False, "", False)
                                         End If
                                     Next
                                 End If
