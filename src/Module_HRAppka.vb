@@ -30,8 +30,8 @@ Public Module Module_HRAppka
             LOG_Zapisz_do_LOGu("Logowanie do HRAppki...", "", "Ścieżka do plików LOG")
 
             ' Set up the request
-            Dim _Tekst_JSON As New System.Web.Script.Serialization.JavaScriptSerializer()
-            Dim _JSON As Object = _POST_GET("api/auth", "{""email"": " & _Tekst_JSON.Serialize(_email.Trim) & ",""password"": " & _Tekst_JSON.Serialize(_Pass.Trim) & "}", True)
+            Dim serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
+            Dim _JSON As Object = _POST_GET("api/auth", "{""email"": " & serializer.Serialize(_email.Trim) & ",""password"": " & serializer.Serialize(_Pass.Trim) & "}", True)
             ' If the login failed, _POST_GET has returned an empty ArrayList or Nothing, and this
             ' lookup throws. The Catch below turns that into a False result rather than an error
             ' for the caller.
@@ -242,11 +242,11 @@ Public Module Module_HRAppka
     ''' <summary>
     ''' ODCZYT Osoby
     ''' </summary>
-    ''' <param name="_Contractors_ID"></param>
+    ''' <param name="_Employees_ID"></param>
     ''' <returns></returns>
-    Public Function Employees_Get_Full_Data(_Contractors_ID As Integer) As Object
+    Public Function Employees_Get_Full_Data(_Employees_ID As Integer) As Object
         ' Set up the request
-        Return _POST_GET("api/employees/get", "{""ids"": [" & _Contractors_ID & "]}", True)
+        Return _POST_GET("api/employees/get", "{""ids"": [" & _Employees_ID & "]}", True)
     End Function
     ''' <summary>
     ''' Employee - get notes 'notatki'
@@ -585,47 +585,46 @@ Public Module Module_HRAppka
     ''' must check for both cases before indexing the result.
     ''' </summary>
     Public Function _POST_GET(_Metoda As String, _JSON As String, _Jako_Post As Boolean) As Object
-        Dim _wWwW As String = "", _WYNIK As String
-        Dim Resp As WebRequest
+        Dim _WYNIK As String
+        Dim httpRequest As WebRequest
         Try
             If _Jako_Post Then
                 ' POST callers send _JSON as the request body and add nothing to the address.
-                Resp = WebRequest.Create(JK_LastChar(_www, "/") & _Metoda)
+                httpRequest = WebRequest.Create(JK_LastChar(_www, "/") & _Metoda)
             Else
                 ' GET callers pass a query string in _JSON, not JSON, e.g.
                 ' "modifiedAfter=YYYY-MM-DD&limit=500&offset=0". _www already ends with "/", so
                 ' this yields _www & "api/cars/list?modifiedAfter=...". With an empty _JSON the
                 ' address ends in a bare "?".
-                _wWwW = _www & _Metoda & "?" & _JSON
-                Resp = WebRequest.Create(_wWwW)
+                httpRequest = WebRequest.Create(_www & _Metoda & "?" & _JSON)
             End If
 
             'api - key_Auth
             If _Metoda <> "api/auth" Then
-                Resp.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
+                httpRequest.Headers.Add("authorization", _API_KEY_prefix & _API_KEY)
             End If
-            Resp.ContentType = "application/json"
+            httpRequest.ContentType = "application/json"
 
             ' For POST, ContentLength is set before GetRequestStream is called. HttpWebRequest
             ' refuses header changes once the request stream is open, so this order must stay.
             If _Jako_Post Then
                 Dim data() As Byte = System.Text.Encoding.UTF8.GetBytes(_JSON)
-                Resp.Method = "POST"
-                Resp.ContentLength = data.Length
-                Dim stream As System.IO.Stream = Resp.GetRequestStream
+                httpRequest.Method = "POST"
+                httpRequest.ContentLength = data.Length
+                Dim stream As System.IO.Stream = httpRequest.GetRequestStream
                 stream.Write(data, 0, data.Length)
                 ' The body is flushed and the stream closed before GetResponse, so the whole body
                 ' has been handed over when the reply is awaited.
                 stream.Flush()
                 stream.Close()
             Else
-                Resp.Method = "GET"
+                httpRequest.Method = "GET"
             End If
 
 
             ' GetResponse throws a WebException for 4xx and 5xx replies. Error bodies such as HTTP
             ' 422 field errors therefore never reach the decoder and end in the Catch below.
-            Using respStream = Resp.GetResponse.GetResponseStream
+            Using respStream = httpRequest.GetResponse.GetResponseStream
                 Using StreamReader = New IO.StreamReader(respStream)
                     _WYNIK = StreamReader.ReadToEnd
                 End Using
@@ -638,9 +637,7 @@ Public Module Module_HRAppka
 
             ' Decoding failures are logged inside dekoduj_dane and come back here as Nothing, not
             ' as an exception.
-            Dim res = dekoduj_dane(_WYNIK)
-
-            Return res
+            Return dekoduj_dane(_WYNIK)
         Catch ex As Exception
             _Last_Json = ex.Message
             ' The login body carries the plain password, so for "api/auth" the logged request is
