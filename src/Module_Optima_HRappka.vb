@@ -19,7 +19,6 @@ Module Module_Optima_HRappka
             ' itself.
             Dim Pracownik As CDNPrac.Pracownik = Pracownicy.AddNew()
             Dim Historia As CDNPrac.Historia = Pracownik.Historia.AddNew()
-            Dim Adres As CDNHeal.Adres = Historia.Adres
 
             Dim Pracownicy_data As Object
             Dim Pracownicy_data_personal_details As Object
@@ -68,13 +67,13 @@ Module Module_Optima_HRappka
                     Historia.Obywatelstwo = Pracownicy_data_personal_details("up_citizenship")
                     Historia.Plec = Pracownicy_data_personal_details("up_sex")
                     Try
-                        Dim przelicz_data As String = Pracownicy_data_personal_details("up_birth_date")
+                        Dim data_urodzenia As String = Pracownicy_data_personal_details("up_birth_date")
                         ' The birth date is assigned only when it is present and not blank after
                         ' trimming. Otherwise DataUr keeps whatever value the new record already
                         ' has.
-                        If Not IsNothing(przelicz_data) Then
-                            If przelicz_data.Trim() <> "" Then
-                                Historia.DataUr = przelicz_data
+                        If Not IsNothing(data_urodzenia) Then
+                            If data_urodzenia.Trim() <> "" Then
+                                Historia.DataUr = data_urodzenia
                             End If
                         End If
                     Catch ex As Exception
@@ -245,8 +244,7 @@ Module Module_Optima_HRappka
 
             LOG_Zapisz_do_LOGu("Błąd dodawania pracownika (ID pracownika HRappka: " & PracID & ") " & ex.Message, "", "Ścieżka do plików LOG")
 
-            Dim wynik As String = "Błąd"
-            Return wynik
+            Return "Błąd"
         End Try
     End Function
 
