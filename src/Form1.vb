@@ -1,6 +1,4 @@
-Imports System.IO
 Imports System.Text
-Imports System.Web.Script.Serialization
 Imports System.Data.OleDb
 Imports System.Globalization
 Imports JK_Bibliotekax_4
