@@ -117,8 +117,8 @@ Public Class Form1
 
 
     Private Sub Importuj_Dane()
-        Dim pom1 As String
-        Dim a As Integer = 0
+        Dim nieobecnosc As String
+        Dim lp As Integer = 0
         DataGridView1.AutoGenerateColumns = True
         DataGridView1.Columns.Clear()
         DataGridView1.DataSource = Nothing
@@ -142,10 +142,10 @@ Public Class Form1
                         ' If any lines are corrupt, report an error and continue parsing.  
                         While Not MyReader.EndOfData
                             Try
-                                a += 1
+                                lp += 1
                                 currentRow = MyReader.ReadFields()
                                 dt.Rows.Add()
-                                dt.Rows(dt.Rows.Count - 1)("Lp") = a
+                                dt.Rows(dt.Rows.Count - 1)("Lp") = lp
                                 dt.Rows(dt.Rows.Count - 1)("pracownik") = currentRow(0)
                                 dt.Rows(dt.Rows.Count - 1)("data") = currentRow(1)
                                 dt.Rows(dt.Rows.Count - 1)("od") = currentRow(2)
@@ -169,10 +169,10 @@ Public Class Form1
                         ' If any lines are corrupt, report an error and continue parsing.  
                         While Not MyReader.EndOfData
                             Try
-                                a += 1
+                                lp += 1
                                 currentRow = MyReader.ReadFields()
                                 dt.Rows.Add()
-                                dt.Rows(dt.Rows.Count - 1)("Lp") = a
+                                dt.Rows(dt.Rows.Count - 1)("Lp") = lp
                                 dt.Rows(dt.Rows.Count - 1)("pracownik") = currentRow(0)
                                 dt.Rows(dt.Rows.Count - 1)("akronim") = currentRow(1)
                                 dt.Rows(dt.Rows.Count - 1)("stawka") = currentRow(2).ToString.Replace(" ", "")
@@ -196,14 +196,14 @@ Public Class Form1
                         ' If any lines are corrupt, report an error and continue parsing.  
                         While Not MyReader.EndOfData
                             Try
-                                a += 1
+                                lp += 1
                                 currentRow = MyReader.ReadFields()
                                 dt.Rows.Add()
-                                dt.Rows(dt.Rows.Count - 1)("Lp") = a
+                                dt.Rows(dt.Rows.Count - 1)("Lp") = lp
                                 dt.Rows(dt.Rows.Count - 1)("pracownik") = currentRow(0)
                                 dt.Rows(dt.Rows.Count - 1)("od") = currentRow(1)
                                 dt.Rows(dt.Rows.Count - 1)("do") = currentRow(2)
-                                pom1 = "błąd odszukania nieobecności"
+                                nieobecnosc = "błąd odszukania nieobecności"
                                 Dim tab2 As DataTable = Nothing
                                 If Rejestr_Odczytaj("Własne kody nieobecności") = "Tak" Then
                                     tab2 = Tabela_Select("TNB_TnbId, TNB_Akronim, TNB_Nazwa", "CDN.TypNieobec", "TNB_Nieaktywny=0 and substring(TNB_Akronim,1,2)='" & currentRow(3).Replace("'", "''") & "'", "TNB_Nazwa", False)
@@ -211,9 +211,9 @@ Public Class Form1
                                     tab2 = Tabela_Select("TNB_TnbId, TNB_Akronim, TNB_Nazwa", "CDN.TypNieobec", "TNB_Nieaktywny=0 and TNB_Akronim='" & currentRow(3).Replace("'", "''") & "'", "TNB_Nazwa", False)
                                 End If
                                 If tab2.Rows.Count > 0 Then
-                                    pom1 = tab2.Rows(0).Item("TNB_Nazwa")
+                                    nieobecnosc = tab2.Rows(0).Item("TNB_Nazwa")
                                 End If
-                                dt.Rows(dt.Rows.Count - 1)("nieobecność") = pom1
+                                dt.Rows(dt.Rows.Count - 1)("nieobecność") = nieobecnosc
                             Catch ex As Microsoft.VisualBasic.FileIO.  _
                                     MalformedLineException
                                 Label_Ostatnio.Text = "nie udało się poprawnie zaimportować danych!"
@@ -249,11 +249,11 @@ Public Class Form1
                                 da.Dispose()
                                 cmd.Dispose()
                             End Using
-                            a = 0
+                            lp = 0
                             For Each dr3 As DataRow In dbtabela.Rows
-                                a += 1
+                                lp += 1
                                 dt.Rows.Add()
-                                dt.Rows(dt.Rows.Count - 1)("Lp") = a
+                                dt.Rows(dt.Rows.Count - 1)("Lp") = lp
                                 dt.Rows(dt.Rows.Count - 1)("pracownik") = dr3(0)
                                 Dim kolumna As Integer = 1
                                 For kolumna = 1 To ilosc_dodatkow
@@ -280,10 +280,10 @@ Public Class Form1
                             ' If any lines are corrupt, report an error and continue parsing.  
                             While Not MyReader.EndOfData
                                 Try
-                                    a += 1
+                                    lp += 1
                                     currentRow = MyReader.ReadFields()
                                     dt.Rows.Add()
-                                    dt.Rows(dt.Rows.Count - 1)("Lp") = a
+                                    dt.Rows(dt.Rows.Count - 1)("Lp") = lp
                                     dt.Rows(dt.Rows.Count - 1)("pracownik") = currentRow(0)
                                     Dim kolumna As Integer = 1
                                     For kolumna = 1 To ilosc_dodatkow
